@@ -175,11 +175,6 @@ Public Class ValvaLia
             'Call function to get the header part
             '
             strHeader = GetTransferOutCopyHeader4Print(Con, CriteriaTable, UnitFormat, strBilledQtyPrecision)
-            CriteriaTable.Add("ToDate", Print_TransactionDate)
-            CriteriaTable.Add("ToNumber", CInt(Print_TransactionNumber))
-            CriteriaTable.Add("ToStore", CInt(Print_ToStoreCode))
-            CriteriaTable.Add("FromStore", CInt(Print_StoreCode))
-            CriteriaTable.Add("ToSeries", Print_TransactionSeries)
 
             'Call function to get the detail part
             str1 = GetTransferOutCopyDetail4Print(Con, CriteriaTable, 0, UnitFormat, strBilledQtyPrecision)
