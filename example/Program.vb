@@ -16,7 +16,7 @@ Module Program
             Plugin.TransactionNumber = CInt(Args(4))
             Plugin.Type = Args(5)
             Dim Report As XtraReport = Plugin.CreatePrint()
-            Dim Controls = From Field In Report.GetType().GetFields() Select Name = Field.Name, Control = CType(Field.GetValue(Report), XRControl)
+            Dim Controls = (From Field In Report.GetType().GetFields() Select Name = Field.Name, Control = CType(Field.GetValue(Report), XRControl)).ToList()
             For Each Label In Controls.Where(Function(c) TypeOf c.Control Is XRLabel)
                 Console.WriteLine(Label.Name & ": " & Label.Control.Text)
             Next
