@@ -149,7 +149,6 @@ Public Class ValvaLia
             Dim ToPrint As TOPrint4ElteroWatch
             Dim strHeader As String
             Dim strProduct As String
-            Dim str1 As String
             Dim xmlDoc As XmlDocument
 
 
@@ -163,13 +162,12 @@ Public Class ValvaLia
             ' Printed number is series, a space, then the number. For example, series "TO" with
             ' number 42 gives "TO 42".
             Dim strTranNo As String = Print_TransactionSeries & " " & CStr(Print_TransactionNumber)
-            Dim intStoreCode As Integer = Print_StoreCode
             ' These keys select the transfer for the header and detail calls.
             Dim CriteriaTable As New Hashtable()
             CriteriaTable.Add("ToDate", Print_TransactionDate)
-            CriteriaTable.Add("ToNumber", CInt(Print_TransactionNumber))
-            CriteriaTable.Add("ToStore", CInt(Print_ToStoreCode))
-            CriteriaTable.Add("FromStore", CInt(Print_StoreCode))
+            CriteriaTable.Add("ToNumber", Print_TransactionNumber)
+            CriteriaTable.Add("ToStore", Print_ToStoreCode)
+            CriteriaTable.Add("FromStore", Print_StoreCode)
             CriteriaTable.Add("ToSeries", Print_TransactionSeries)
             '
             'Call function to get the header part
@@ -177,8 +175,7 @@ Public Class ValvaLia
             strHeader = GetTransferOutCopyHeader4Print(Con, CriteriaTable, UnitFormat, strBilledQtyPrecision)
 
             'Call function to get the detail part
-            str1 = GetTransferOutCopyDetail4Print(Con, CriteriaTable, 0, UnitFormat, strBilledQtyPrecision)
-            Dim output As String = str1
+            Dim output As String = GetTransferOutCopyDetail4Print(Con, CriteriaTable, 0, UnitFormat, strBilledQtyPrecision)
             '
             Dim xdoc As XDocument = XDocument.Parse(output)
             ' --------------------------------------------------------------------.]
@@ -198,8 +195,6 @@ Public Class ValvaLia
              Order By item.Attribute("ProductName").Value Ascending _
              Select item _
             )
-            Dim str2 As String = xdoc.ToString
-            Dim str3 As String = sortedXDoc.ToString
             '
             'Call function to get the store details
             StrProduct = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_StoreCode)
