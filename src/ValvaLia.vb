@@ -148,7 +148,7 @@ Public Class ValvaLia
             '
             Dim ToPrint As TOPrint4ElteroWatch
             Dim strHeader As String
-            Dim strProduct As String
+            Dim strStoreXml As String
             Dim xmlDoc As XmlDocument
 
 
@@ -197,14 +197,14 @@ Public Class ValvaLia
             )
             '
             'Call function to get the store details
-            StrProduct = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_StoreCode)
+            strStoreXml = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_StoreCode)
             Dim docstore As XmlDocument
             'Load the XML Data
-            If StrProduct.Contains("<StoreDetails>") = True Then
+            If strStoreXml.Contains("<StoreDetails>") = True Then
                 docstore = New XmlDocument()
-                docstore.LoadXml(StrProduct)
+                docstore.LoadXml(strStoreXml)
             Else
-                Throw New ApplicationException(strProduct + "-" + "ssp_GetStoreDetails4PrintOut")
+                Throw New ApplicationException(strStoreXml + "-" + "ssp_GetStoreDetails4PrintOut")
             End If
             ' Each attribute read below must exist on the Store node, or the Value access throws.
             Dim Nodestore As XmlNode = docstore.SelectSingleNode("//StoreDetails/Store")
@@ -221,13 +221,13 @@ Public Class ValvaLia
 
 
             ' The same procedure is called again, now for the receiving store.
-            StrProduct = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_ToStoreCode)
+            strStoreXml = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_ToStoreCode)
             'Load the XML Data
-            If StrProduct.Contains("<StoreDetails>") = True Then
+            If strStoreXml.Contains("<StoreDetails>") = True Then
                 xmlDoc = New XmlDocument()
-                xmlDoc.LoadXml(StrProduct)
+                xmlDoc.LoadXml(strStoreXml)
             Else
-                Throw New ApplicationException(strProduct + "-" + "ssp_GetStoreDetails4PrintOut")
+                Throw New ApplicationException(strStoreXml + "-" + "ssp_GetStoreDetails4PrintOut")
             End If
             Dim NodeToStore As XmlNode = xmlDoc.SelectSingleNode("//StoreDetails/Store")
             Dim strToStoreAddress1 As String = NodeToStore.Attributes("Address1").Value
@@ -252,31 +252,31 @@ Public Class ValvaLia
 
             ' Builds the receiving store's block. Empty parts are skipped and each present part
             ' ends its own line, so an address with only Address1 and a phone gives two lines.
-            Dim strSupName As New StringBuilder
+            Dim strSupDetails As New StringBuilder
             If strToStoreAddress1 <> "" Then
-                strSupName.Append(strToStoreAddress1)
-                strSupName.Append(ControlChars.CrLf)
+                strSupDetails.Append(strToStoreAddress1)
+                strSupDetails.Append(ControlChars.CrLf)
             End If
             If strToStoreAddress2 <> "" Then
-                strSupName.Append(strToStoreAddress2)
-                strSupName.Append(ControlChars.CrLf)
+                strSupDetails.Append(strToStoreAddress2)
+                strSupDetails.Append(ControlChars.CrLf)
             End If
             If strToStoreAddress3 <> "" Then
-                strSupName.Append(strToStoreAddress3)
-                strSupName.Append(ControlChars.CrLf)
+                strSupDetails.Append(strToStoreAddress3)
+                strSupDetails.Append(ControlChars.CrLf)
             End If
             If strToStoreTel <> "" Then
-                strSupName.Append(Trim("Phone" & " " & ":" & " " & strToStoreTel))
-                strSupName.AppendLine()
+                strSupDetails.Append(Trim("Phone" & " " & ":" & " " & strToStoreTel))
+                strSupDetails.AppendLine()
             End If
             If strToTinNo <> "" Then
                 ToPrint.lblSupTIN.Text = strToTinNo
-                strSupName.AppendLine()
+                strSupDetails.AppendLine()
 
             End If
             ' The supplier labels on this layout show the receiving store.
             ToPrint.lblSupplierName.Text = strToStoreBrandName
-            ToPrint.lblSupAddress.Text = strSupName.ToString
+            ToPrint.lblSupAddress.Text = strSupDetails.ToString
             Dim strStoreDetails As New StringBuilder
             If strStoreAddress1 <> "" Then
                 strStoreDetails.Append(strStoreAddress1)
